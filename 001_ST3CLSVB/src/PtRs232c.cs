@@ -880,8 +880,8 @@ namespace ST3CLS_VB
         {
             // Polls the status with getPtStatus and repeats while
             // Common.chkPrintTransmissionCondition gives a nonzero code other than -99. While busy
-            // (-1) it waits 500 ms per retry. The error codes -21, -23, -25 and -26 are shown as
-            // -1, -3, -5 and -6, and polling also continues on these, so the method only returns
+            // (-1) it waits 500 ms per retry. The error codes -21 to -26 are shown as -1 to -6,
+            // and polling also continues on these, so the method only returns
             // on 0, -99 or a failed exchange. stop() ends it only through the 253 raised inside
             // sendCommand.
             int intChkSts = -99;
@@ -918,8 +918,20 @@ namespace ST3CLS_VB
 
                             break;
 
+                        case -22:
+                            grvIntOutputStatus = -2;
+                            DoEvent();
+
+                            break;
+
                         case -23:
                             grvIntOutputStatus = -3;
+                            DoEvent();
+
+                            break;
+
+                        case -24:
+                            grvIntOutputStatus = -4;
                             DoEvent();
 
                             break;
@@ -1004,8 +1016,20 @@ namespace ST3CLS_VB
 
                             break;
 
+                        case -22:
+                            grvIntOutputStatus = -2;
+                            DoEvent();
+
+                            break;
+
                         case -23:
                             grvIntOutputStatus = -3;
+                            DoEvent();
+
+                            break;
+
+                        case -24:
+                            grvIntOutputStatus = -4;
                             DoEvent();
 
                             break;
