@@ -282,7 +282,7 @@ Public Class frmMainForm
         Stx = Stx & Esc & "Z"
         Stx = Stx & Etx
         StxETxData = System.Text.Encoding.GetEncoding("Shift_JIS").GetBytes(Stx)
-        ReDim RawData(ASCIIData.Length + BMPData.Length + StxETxData.Length)
+        ReDim RawData(ASCIIData.Length + BMPData.Length + StxETxData.Length - 1)
         Array.Copy(ASCIIData, 0, RawData, 0, ASCIIData.Length)
         Array.Copy(BMPData, 0, RawData, ASCIIData.Length, BMPData.Length)
         Array.Copy(StxETxData, 0, RawData, ASCIIData.Length + BMPData.Length, StxETxData.Length)
