@@ -78,35 +78,34 @@ class Printer:
 
 
 def serve(master, printer):
-    frame = None                    # label data received so far
+    pending = b''                   # label data whose ETX has not come yet
     while True:
         ready, _, _ = select.select([master], [], [], 0.05)
         printer.run()
         if not ready:
             continue
-        data = os.read(master, 65536)
+        data = pending + os.read(master, 65536)
+        pending = b''
         replies = b''
-        if frame is not None:
-            frame += data
-        else:
-            for i, byte in enumerate(data):
-                if byte == ENQ:
-                    replies += printer.status()
-                elif byte == CAN:
-                    printer.cancel()
-                    replies += bytes([ACK])
-                elif byte == STX:
-                    frame = data[i:]
+        while data:
+            if data[0] == STX:
+                end = frame_end(data)
+                if end < 0:
+                    pending = data
                     break
-                else:
-                    replies += bytes([NAK])
-                    break
-        if frame is not None:
-            end = frame_end(frame)
-            if end >= 0:
-                printer.take(frame[:end + 1])
+                printer.take(data[:end + 1])
                 replies += bytes([ACK])
-                frame = None
+                data = data[end + 1:]
+            elif data[0] == ENQ:
+                replies += printer.status()
+                data = data[1:]
+            elif data[0] == CAN:
+                printer.cancel()
+                replies += bytes([ACK])
+                data = data[1:]
+            else:
+                replies += bytes([NAK])     # not label data: refused whole
+                break
         if replies:
             os.write(master, replies)
 
