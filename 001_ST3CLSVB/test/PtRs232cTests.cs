@@ -9,7 +9,7 @@ namespace ST3CLS_VB.Tests
     /// </summary>
     public class PtRs232cTests
     {
-        private static readonly byte[] TwoLabels = Encoding.ASCII.GetBytes("\x02\x1bA\x1bH0100\x1bV0100\x1bL0202\x1bXMTEST\x1bQ2\x1bZ\x03");
+        private static readonly byte[] TwoLabels = Encoding.ASCII.GetBytes("\u0002\u001bA\u001bH0100\u001bV0100\u001bL0202\u001bXMTEST\u001bQ2\u001bZ\u0003");
 
         private static PtRs232c Open(PrinterStandIn printer, int timeout = 3000)
         {
@@ -48,7 +48,7 @@ namespace ST3CLS_VB.Tests
                 var port = Open(printer);
                 var status = port.getPtStatus();
                 Assert.Equal(0, status.Ret);
-                Assert.Equal(Encoding.ASCII.GetBytes("\x02  A000000\x03"), status.ReceiveData);
+                Assert.Equal(Encoding.ASCII.GetBytes("\u0002  A000000\u0003"), status.ReceiveData);
                 Assert.Equal(status.ReceiveData, port.sendCommand(new byte[] { 5 }).ReceiveData);
                 port.close();
             }
@@ -125,7 +125,7 @@ namespace ST3CLS_VB.Tests
             using (var printer = new PrinterStandIn())
             {
                 var port = Open(printer, 500);
-                Assert.Equal(254, port.outputLabel(Encoding.ASCII.GetBytes("\x02\x1bA\x1bQ1")).Ret);
+                Assert.Equal(254, port.outputLabel(Encoding.ASCII.GetBytes("\u0002\u001bA\u001bQ1")).Ret);
                 port.close();
             }
         }
