@@ -10,6 +10,7 @@ which is what the program opens for port 1) and answers from its own state:
   CAN            -> ends the job, ACK
 --paper N: labels of paper loaded (default: no limit); once it runs out the status is 'c'.
 --save FILE: each label frame it takes (STX to ETX) is written to FILE.
+--no-status: status replies turned off; ENQ is answered with NAK alone.
 It runs until it is ended, and prints one line once its port is ready.
 """
 import argparse
@@ -42,13 +43,16 @@ def frame_end(frame):
 
 
 class Printer:
-    def __init__(self, paper, save):
+    def __init__(self, paper, save, no_status):
         self.paper = paper          # None: no limit
         self.save = save
+        self.no_status = no_status
         self.remaining = 0          # labels of the job still to print
         self.next_label = 0.0
 
     def status(self):
+        if self.no_status:
+            return bytes([NAK])
         if self.paper == 0:
             state = b'c'            # paper end
         elif self.remaining > 0:
@@ -115,6 +119,7 @@ def main():
     parser.add_argument('path', nargs='?', default='COM1', help='where to link the port')
     parser.add_argument('--paper', type=int, default=None, help='labels of paper loaded')
     parser.add_argument('--save', default=None, help='file for each label frame taken')
+    parser.add_argument('--no-status', action='store_true', help='answer ENQ with NAK alone')
     args = parser.parse_args()
 
     master, slave = os.openpty()    # the slave descriptor stays open for the program's reopens
@@ -125,7 +130,7 @@ def main():
     signal.signal(signal.SIGTERM, lambda *_: sys.exit(0))
     try:
         print('printer ready on ' + args.path, flush=True)
-        serve(master, Printer(args.paper, args.save))
+        serve(master, Printer(args.paper, args.save, args.no_status))
     finally:
         os.remove(args.path)
 

@@ -330,9 +330,9 @@ namespace ST3CLS_VB
                     {
                         udpOutputLabelResultValue.Ret = receiveData.Ret;
                     }
-                    // This is not reached when an exception is thrown, so after any exception in
-                    // this block the flag stays true. Later outputLabel calls then return 1 and
-                    // close() returns false.
+                    // The job has ended, whatever its result; the catch below does the same after
+                    // an exception.
+                    grvIntOutputStatus = 0;
                     grvBlnPrintingNow = false;
                     Common.outputDebugLog("PtRs232c", "outputLabel", "印刷終了");
                 }
@@ -346,6 +346,8 @@ namespace ST3CLS_VB
             {
                 Common.outputLog("PtRs232c", "outputLabel", ex.Message);
                 udpOutputLabelResultValue.Ret = 255;
+                grvIntOutputStatus = 0;
+                grvBlnPrintingNow = false;
             }            
 
             Common.outputDebugLog("PtRs232c", "outputLabel", "戻り値：" + udpOutputLabelResultValue.Ret);

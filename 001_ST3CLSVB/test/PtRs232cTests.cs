@@ -71,6 +71,18 @@ namespace ST3CLS_VB.Tests
         }
 
         [Fact]
+        public void AStatusReplyTooShortToReadFailsThePrintButFreesThePort()
+        {
+            using (var printer = new PrinterStandIn("--no-status"))
+            {
+                var port = Open(printer);
+                Assert.Equal(255, port.outputLabel(TwoLabels).Ret);
+                Assert.Equal(255, port.outputLabel(TwoLabels).Ret);
+                Assert.True(port.close());
+            }
+        }
+
+        [Fact]
         public void CancelDuringPrintingEndsTheJob()
         {
             using (var printer = new PrinterStandIn())
