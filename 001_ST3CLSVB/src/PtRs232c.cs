@@ -8,7 +8,7 @@ namespace ST3CLS_VB
     /// <summary>
     /// ＲＳ－２３２Ｃ制御クラス
     /// </summary>
-    public class PtRs232c : object
+    public class PtRs232c
     {
         private PtRs232cParam grvPrpParam;          //RS232Cの設定
         private System.IO.Ports.SerialPort grvSrpPort; //シリアルポート
@@ -353,11 +353,11 @@ namespace ST3CLS_VB
             Common.outputDebugLog("PtRs232c", "outputLabel", "戻り値：" + udpOutputLabelResultValue.Ret);
             // Logs each status byte as a character through VB Chr. Before any status is received,
             // StatusData is the zero-filled 11-byte default.
-            Common.outputDebugLog("PtRs232c", "outputLabel", "戻り値(ステータス)：" + Microsoft.VisualBasic.Strings.Chr((int)udpOutputLabelResultValue.Status));
+            Common.outputDebugLog("PtRs232c", "outputLabel", "戻り値(ステータス)：" + Microsoft.VisualBasic.Strings.Chr(udpOutputLabelResultValue.Status));
             string tmpStr = "";
             for (int i = 0; i <= udpOutputLabelResultValue.StatusData.Length - 1; i++)
             {
-                tmpStr += Microsoft.VisualBasic.Strings.Chr((int)udpOutputLabelResultValue.StatusData[i]);
+                tmpStr += Microsoft.VisualBasic.Strings.Chr(udpOutputLabelResultValue.StatusData[i]);
             }
             Common.outputDebugLog("PtRs232c", "outputLabel", "戻り値(データ)：" + tmpStr);
             Common.outputDebugLog("PtRs232c", "outputLabel", "====================================終了====================================");
@@ -465,7 +465,7 @@ namespace ST3CLS_VB
 
             for (int i = 0; i <= udpReceiveDataValue.ReceiveLen - 1; i++)
             {
-                strData += Microsoft.VisualBasic.Strings.Chr((int)udpReceiveDataValue.ReceiveData[i]);
+                strData += Microsoft.VisualBasic.Strings.Chr(udpReceiveDataValue.ReceiveData[i]);
 
             }
             Common.outputDebugLog("PtRs232c", "sendCommand", "戻り値(データ)：" + strData);
@@ -562,8 +562,6 @@ namespace ST3CLS_VB
         private byte sockSend(byte[] prmBytSendData)
         {
             byte bytRet = 0;
-            System.Threading.TimerCallback timCallback = null;
-            System.Threading.Timer timTimer = null;
 
             Common.outputDebugLog("PtRs232c", "sockSend", "====================================開始====================================");
 
@@ -631,14 +629,6 @@ namespace ST3CLS_VB
                 this.grvSrpPort.DiscardOutBuffer();
                 bytRet = 255;
             }
-            finally
-            {
-                if (timTimer != null)
-                {
-                    Common.outputDebugLog("PtRs232c", "sockSend", "タイマー監視終了");
-                    timTimer.Dispose();
-                }
-            }
             Common.outputDebugLog("PtRs232c", "sockSend", "====================================終了====================================");
             return bytRet;
         }
@@ -692,14 +682,13 @@ namespace ST3CLS_VB
                     if (intBytes > 0)
                     {
                         udpReceiveDataValue.ReceiveLen = intBytes;
-                        // intBytes - 1 + 1 is simply intBytes. Only the bytes counted at this
-                        // moment are read, so any bytes that arrive during the loop are left for
-                        // the next call.
-                        udpReceiveDataValue.ReceiveData = new byte[intBytes - 1 + 1];
+                        // Only the bytes counted at this moment are read, so any bytes that arrive
+                        // during the loop are left for the next call.
+                        udpReceiveDataValue.ReceiveData = new byte[intBytes];
                         for (int intCnt = 0; intCnt <= intBytes - 1; intCnt++)
                         {
                             udpReceiveDataValue.ReceiveData[intCnt] = Convert.ToByte(this.grvSrpPort.ReadByte());
-                            Common.outputDebugLog("PtRs232c", "subSockReceive", "受信データ：" + Microsoft.VisualBasic.Strings.Chr((int)udpReceiveDataValue.ReceiveData[intCnt]));
+                            Common.outputDebugLog("PtRs232c", "subSockReceive", "受信データ：" + Microsoft.VisualBasic.Strings.Chr(udpReceiveDataValue.ReceiveData[intCnt]));
                         }
                         break;
                     }
@@ -837,7 +826,7 @@ namespace ST3CLS_VB
                                 if (udbSubSockReceiveDataValue.Ret == 0)
                                 {
                                     udpReceiveDataValue.ReceiveLen = aryDatarcv.Count;
-                                    udpReceiveDataValue.ReceiveData = new byte[udpReceiveDataValue.ReceiveLen - 1 + 1];
+                                    udpReceiveDataValue.ReceiveData = new byte[udpReceiveDataValue.ReceiveLen];
                                     for (int intCnt = 0; intCnt <= udpReceiveDataValue.ReceiveLen - 1; intCnt++)
                                     {
                                         udpReceiveDataValue.ReceiveData[intCnt] = Convert.ToByte(aryDatarcv[intCnt]);
