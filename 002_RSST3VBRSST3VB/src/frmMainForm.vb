@@ -25,10 +25,10 @@ Public Class frmMainForm
     Private PtRs232c As New PtRs232c
 
     '*******************************************************
-    '処理名 : btm_end_click
+    '処理名 : btn_End_Click
     '機能   : 終了
     '*******************************************************
-    Private Sub btm_End_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_End.Click
+    Private Sub btn_End_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_End.Click
         '終了
         Application.Exit()
     End Sub
@@ -53,7 +53,7 @@ Public Class frmMainForm
         Refresh()
 
         'パラメータ取得
-        objParam.ComPort = "COM" & Convert.ToString(txtRscPort.Text)
+        objParam.ComPort = "COM" & txtRscPort.Text
         ' The baud code is the list index plus one; the default 19200bps (index 1) sends 2. With
         ' no selection the field keeps the structure's default.
         Select Case cmbRscBaudrate.SelectedIndex
@@ -83,20 +83,20 @@ Public Class frmMainForm
         ' Only 0, -1 and -2 are handled; any other return leaves the controls disabled above as
         ' they are.
         If ret = 0 Then
-            txtStatus.Text = Convert.ToString("接続成功")
+            txtStatus.Text = "接続成功"
             btn_open.Enabled = False
             btn_label.Enabled = True
             btn_Cancel.Enabled = True
             btn_close.Enabled = True
         ElseIf ret = -1 Then
-            txtStatus.Text = Convert.ToString("接続失敗")
+            txtStatus.Text = "接続失敗"
             btn_open.Enabled = True
             btn_label.Enabled = False
             btn_close.Enabled = False
             btn_End.Enabled = True
             pnlRs232c.Enabled = True
         ElseIf ret = -2 Then
-            txtStatus.Text = Convert.ToString("パラメータエラー")
+            txtStatus.Text = "パラメータエラー"
             btn_open.Enabled = True
             btn_label.Enabled = False
             btn_close.Enabled = False
@@ -118,10 +118,7 @@ Public Class frmMainForm
         '発行
         Dim objRecieve As PtOutputResult
         Dim RawData() As Byte
-        Dim asmPath As String
         Dim strAplPath As String
-
-        asmPath = System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase
 
         ' Both files are looked up in the folder of the executable, not the current directory.
         strAplPath = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
@@ -161,7 +158,6 @@ Public Class frmMainForm
         Else
             Dim FS As FileStream
             Dim BR As BinaryReader
-            Dim sFileData As [Byte]()
             Dim sFileName As String
 
             sFileName = strAplPath & "\" & "Label.txt"
@@ -171,11 +167,9 @@ Public Class frmMainForm
 
             ' The whole file is sent as raw bytes with no encoding, so Label.txt must already hold
             ' printer data; an empty file gives an empty array.
-            sFileData = BR.ReadBytes(CInt(FS.Length))
+            RawData = BR.ReadBytes(CInt(FS.Length))
             FS.Close()
             BR.Close()
-
-            RawData = sFileData
         End If
 
         'データ送受信
@@ -188,19 +182,19 @@ Public Class frmMainForm
         '受信結果
         Select Case objRecieve.Ret
             Case &H1
-                txtStatus.Text = Convert.ToString("PTS_RINTING")
+                txtStatus.Text = "PTS_RINTING"
             Case &H6
-                txtStatus.Text = Convert.ToString("ラベル印刷完了(ACK)")
+                txtStatus.Text = "ラベル印刷完了(ACK)"
             Case &H15
-                txtStatus.Text = Convert.ToString("ラベル印刷完了(NAK)")
+                txtStatus.Text = "ラベル印刷完了(NAK)"
             Case &HFD
-                txtStatus.Text = Convert.ToString("ラベル印刷中止")
+                txtStatus.Text = "ラベル印刷中止"
             Case &HFE
-                txtStatus.Text = Convert.ToString("タイムアウトエラー(要切断)")
+                txtStatus.Text = "タイムアウトエラー(要切断)"
             Case &HFF
-                txtStatus.Text = Convert.ToString("システムエラー")
+                txtStatus.Text = "システムエラー"
             Case &HFC
-                txtStatus.Text = Convert.ToString("未接続")
+                txtStatus.Text = "未接続"
         End Select
 
         '操作可能
@@ -366,7 +360,7 @@ Public Class frmMainForm
         ret = PtRs232c.close()
 
         If ret Then
-            txtStatus.Text = Convert.ToString("切断成功")
+            txtStatus.Text = "切断成功"
             btn_open.Enabled = True
             btn_End.Enabled = True
             btn_label.Enabled = False
@@ -375,7 +369,7 @@ Public Class frmMainForm
             pnlRs232c.Enabled = True
             Refresh()
         ElseIf Not ret Then
-            txtStatus.Text = Convert.ToString("切断失敗")
+            txtStatus.Text = "切断失敗"
             btn_open.Enabled = False
             btn_End.Enabled = False
             btn_label.Enabled = True
@@ -402,25 +396,25 @@ Public Class frmMainForm
         ' Codes not listed leave the previous text in place.
         Select Case stat
             Case 0
-                txtStatus.Text = Convert.ToString("印刷受付無し")
+                txtStatus.Text = "印刷受付無し"
             Case 1
-                txtStatus.Text = Convert.ToString("印刷処理中")
+                txtStatus.Text = "印刷処理中"
             Case 2
-                txtStatus.Text = Convert.ToString("ラベルデータ送信中")
+                txtStatus.Text = "ラベルデータ送信中"
             Case 3
-                txtStatus.Text = Convert.ToString("完了待ち")
+                txtStatus.Text = "完了待ち"
             Case -1
-                txtStatus.Text = Convert.ToString("オフライン")
+                txtStatus.Text = "オフライン"
             Case -2
-                txtStatus.Text = Convert.ToString("ヘッドオープン")
+                txtStatus.Text = "ヘッドオープン"
             Case -3
-                txtStatus.Text = Convert.ToString("ペーパーエンド")
+                txtStatus.Text = "ペーパーエンド"
             Case -4
-                txtStatus.Text = Convert.ToString("リボンエンド")
+                txtStatus.Text = "リボンエンド"
             Case -5
-                txtStatus.Text = Convert.ToString("センサエラー")
+                txtStatus.Text = "センサエラー"
             Case -6
-                txtStatus.Text = Convert.ToString("カバーオープン")
+                txtStatus.Text = "カバーオープン"
         End Select
     End Sub
 
@@ -456,15 +450,15 @@ Public Class frmMainForm
 
         Select Case objRecieve.Ret
             Case 0
-                txtStatus.Text = Convert.ToString("キャンセル完了")
+                txtStatus.Text = "キャンセル完了"
             Case &HFC
-                txtStatus.Text = Convert.ToString("未接続")
+                txtStatus.Text = "未接続"
             Case &HFD
-                txtStatus.Text = Convert.ToString("中止")
+                txtStatus.Text = "中止"
             Case &HFE
-                txtStatus.Text = Convert.ToString("タイムアウトエラー(要切断)")
+                txtStatus.Text = "タイムアウトエラー(要切断)"
             Case &HFF
-                txtStatus.Text = Convert.ToString("システムエラー")
+                txtStatus.Text = "システムエラー"
         End Select
 
         '再操作可能
